@@ -92,12 +92,13 @@ Module Module1
 
             'データの入力を待つ
             Dim LEndenc As Integer
-            ' The reply counts as complete once BytesToRead is unchanged across a 2 ms sleep; if
-            ' nothing has arrived yet, both counts are 0 and the loop exits at once.
+            Dim LimitTime As Date = Now.AddSeconds(1)
+            ' The reply counts as complete once its 20th character has come and BytesToRead is
+            ' unchanged across a 2 ms sleep; with no reply, the wait ends after 1 s.
             Do While True
                 LEndenc = Form1.SerialPort1.BytesToRead
                 Thread.Sleep(2)
-                If LEndenc = Form1.SerialPort1.BytesToRead Then Exit Do
+                If (LEndenc >= 20 Or Now > LimitTime) And LEndenc = Form1.SerialPort1.BytesToRead Then Exit Do
             Loop
             ' RDat has 4097 entries; a longer reply throws here and the unread bytes stay in the
             ' port buffer.
