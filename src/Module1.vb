@@ -91,18 +91,18 @@ Module Module1
         Try
 
             'データの入力を待つ
-            Dim LEndenc As Integer
+            Dim RLen As Integer '受信済みのバイト数
             Dim LimitTime As Date = Now.AddSeconds(1)
             ' The reply counts as complete once its 20th character has come and BytesToRead is
             ' unchanged across a 2 ms sleep; with no reply, the wait ends after 1 s.
             Do While True
-                LEndenc = Form1.SerialPort1.BytesToRead
+                RLen = Form1.SerialPort1.BytesToRead
                 Thread.Sleep(2)
-                If (LEndenc >= 20 Or Now > LimitTime) And LEndenc = Form1.SerialPort1.BytesToRead Then Exit Do
+                If (RLen >= 20 Or Now > LimitTime) And RLen = Form1.SerialPort1.BytesToRead Then Exit Do
             Loop
             ' RDat has 4097 entries; a longer reply throws here and the unread bytes stay in the
             ' port buffer.
-            For i = 0 To LEndenc - 1
+            For i = 0 To RLen - 1
                 RDat(i) = Form1.SerialPort1.ReadByte
             Next i
         Catch ex As Exception
