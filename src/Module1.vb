@@ -108,8 +108,6 @@ Module Module1
         Catch ex As Exception
             ' Errors are swallowed, so the result is then parsed from whatever RDat holds,
             ' possibly bytes left by an earlier read.
-            Dim msgend As String = ex.Message
-
         End Try
         ' 受信する設定に
         Form1.SerialPort1.ReceivedBytesThreshold = 1
